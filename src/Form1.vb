@@ -30,6 +30,7 @@ Public Class Form1
 
     Private ficha As Boolean = False
     Private inicioTimer As Boolean = False
+    Private procTeclado As LowLevelKeyboardProcDelegate = AddressOf LowLevelKeyboardProc
 
     Private Const WH_KEYBOARD_LL As Integer = 13
 
@@ -84,7 +85,7 @@ Public Class Form1
         Timer1.Interval = 10
         TECLEADO = NativeMethods.SetWindowsHookEx(
         WH_KEYBOARD_LL,
-        AddressOf LowLevelKeyboardProc,
+        procTeclado,
         IntPtr.Zero,
         0)
         Label1.Text = "0:0"
