@@ -81,8 +81,8 @@ Public Class Form1
     End Sub
 
     Private Sub Inicializacionx()
-        ' This replaces the designer's 1000 ms interval, and contador drops by one on every tick.
-        Timer1.Interval = 10
+        ' One tick a second, as contador counts seconds and drops by one on every tick.
+        Timer1.Interval = 1000
         TECLEADO = NativeMethods.SetWindowsHookEx(
         WH_KEYBOARD_LL,
         procTeclado,

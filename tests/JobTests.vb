@@ -20,7 +20,7 @@ Public Class JobTests
             program.WaitForLabel("9:59")
             Assert.Equal("10:0", program.Labels.First())
             program.Press(53)
-            program.WaitForLabel("19:0")
+            program.WaitForLabel("19:58")
             program.Press(53, 53, 53, 53, 53)
             program.WaitForLabel("60:0")
         End Using
@@ -39,46 +39,39 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub CountdownShowsMinutesAndSecondsDroppingOneATick()
+    Public Sub CountdownShowsMinutesAndSecondsDroppingOneASecond()
         Using program As New Program()
             program.Press(53)
-            program.WaitForLabel("9:0")
+            Dim waited = Stopwatch.StartNew()
+            program.WaitForLabel("9:58")
+            Assert.True(waited.Elapsed.TotalSeconds > 2.5)
             Assert.Equal({"10:0", "9:59", "9:58"}, program.Labels.Take(3))
-            Assert.Contains("9:5", program.Labels)
+            program.LeaveCredit(546)
+            program.WaitForLabel("9:6")
         End Using
     End Sub
 
     <Fact>
     Public Sub WarningBeepsPlayVippFiveTimesBeforeTheEnd()
-        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
-        Dim start As New ProcessStartInfo("mono", """" & IO.Path.Combine(AppContext.BaseDirectory, "Keyboard.exe") & """") With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .WorkingDirectory = folder}
-        start.EnvironmentVariables("ALSA_CONFIG_PATH") = IO.Path.Combine(AppContext.BaseDirectory, "asound.conf")
-        Using keyboard = Process.Start(start)
-            Dim readUntil = Sub(text As String)
-                                Dim line As String
-                                Do
-                                    line = keyboard.StandardOutput.ReadLine()
-                                Loop Until line Is Nothing OrElse line = text
-                            End Sub
-            readUntil("volume muted")
-            keyboard.StandardInput.WriteLine(53)
-            readUntil("hook removed")
-            keyboard.StandardInput.Close()
-            keyboard.WaitForExit()
+        Dim before = Program.Played()
+        Using program As New Program()
+            program.Press(53)
+            program.LeaveCredit(11)
+            program.WaitForLabel("0:0")
         End Using
-        Assert.Equal(16000L + 5 * 2000, New IO.FileInfo(IO.Path.Combine(folder, "sound.raw")).Length)
+        Assert.Equal(16000L + 5 * 2000, Program.Played() - before)
     End Sub
 
     <Fact>
     Public Sub SessionEndStopsTheTimerMutesAndSwallowsKeysUntilTheNextCoin()
         Using program As New Program()
             program.Press(53)
+            program.LeaveCredit(2)
             program.WaitForLabel("0:0")
             Dim shown = program.Labels.Count
             Assert.True(program.Muted)
             Assert.Equal({1}, program.Press(65))
-            Threading.Thread.Sleep(200)
+            Threading.Thread.Sleep(1500)
             Assert.Equal(shown, program.Labels.Count)
             Assert.Equal("0:0", program.Label)
             program.Press(53)

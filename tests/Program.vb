@@ -33,6 +33,21 @@ Friend NotInheritable Class Program
         form.Invoke(New MethodInvoker(Sub() AddHandler form.Controls(0).TextChanged, Sub() Labels.Enqueue(form.Controls(0).Text)))
     End Sub
 
+    ' Leaves the session this much credit, as if it had counted down to it.
+    Friend Sub LeaveCredit(seconds As Double)
+        form.Invoke(New MethodInvoker(Sub() GetType(Form1).GetField("contador", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, seconds)))
+    End Sub
+
+    ' What the sound-card stand-in has written to sound.raw in the working folder. A sound is
+    ' written once its player is collected; the last one plays on until its program closes.
+    Friend Shared Function Played() As Long
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        Threading.Thread.Sleep(500)
+        Dim sound As New IO.FileInfo("sound.raw")
+        Return If(sound.Exists, sound.Length, 0L)
+    End Function
+
     Friend ReadOnly Property Muted As Boolean
         Get
             Return StandInVolumeMuted() <> 0
