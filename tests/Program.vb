@@ -26,7 +26,9 @@ Friend NotInheritable Class Program
         ui = New Threading.Thread(Sub() GetType(Form1).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}}))
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
-        Do While Application.OpenForms.Count = 0
+        ' Until the form's handle is made, which is while Load runs, Mono runs an Invoke on the
+        ' calling thread and not on the UI thread.
+        Do Until Application.OpenForms.Count > 0 AndAlso Application.OpenForms(0).InvokeRequired
             Threading.Thread.Sleep(10)
         Loop
         form = Application.OpenForms(0)
@@ -71,9 +73,10 @@ Friend NotInheritable Class Program
         StandInKeyEvent(vkCode, &H80) ' LLKHF_UP
     End Function
 
+    ' Looks on the UI thread, so that the tick which showed the text has ended.
     Friend Sub WaitForLabel(text As String, Optional shownBefore As Integer = 0)
         Dim waited = Stopwatch.StartNew()
-        Do Until Labels.Skip(shownBefore).Contains(text)
+        Do Until CBool(form.Invoke(New Func(Of Boolean)(Function() Labels.Skip(shownBefore).Contains(text))))
             Assert.True(waited.Elapsed.TotalSeconds < 40, "the label never read " & text)
             Threading.Thread.Sleep(10)
         Loop
