@@ -6,7 +6,7 @@ Public Class Form1
     Const WM_APPCOMMAND As UInteger = &H319
     Const APPCOMMAND_VOLUME_MUTE As UInteger = &H8
     Private contador As Double = 0
-    Private minutos, segundos, TECLEADO As Integer
+    Private minutos, segundos, hookTeclado As Integer
 
 
     <StructLayoutAttribute(LayoutKind.Sequential)>
@@ -71,19 +71,19 @@ Public Class Form1
     End Function
 
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        NativeMethods.UnhookWindowsHookEx(TECLEADO)
+        NativeMethods.UnhookWindowsHookEx(hookTeclado)
     End Sub
 
     Private Sub Inicializacion(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Inicializacionx()
+        Inicializar()
 
     End Sub
 
-    Private Sub Inicializacionx()
+    Private Sub Inicializar()
         ' One tick a second, as contador counts seconds and drops by one on every tick.
         Timer1.Interval = 1000
-        TECLEADO = NativeMethods.SetWindowsHookEx(
+        hookTeclado = NativeMethods.SetWindowsHookEx(
         WH_KEYBOARD_LL,
         procTeclado,
         IntPtr.Zero,
@@ -120,13 +120,13 @@ Public Class Form1
                 My.Computer.Audio.Play(My.Resources.vipp, AudioPlayMode.Background)
 
             ElseIf segundos = 0 Then
-                ' The session ends, so only the coin key can start the next one. Inicializacionx
+                ' The session ends, so only the coin key can start the next one. Inicializar
                 ' re-hooks the keyboard and sends the mute command again.
                 ficha = False
                 inicioTimer = False
                 Timer1.Stop()
-                NativeMethods.UnhookWindowsHookEx(TECLEADO)
-                Inicializacionx()
+                NativeMethods.UnhookWindowsHookEx(hookTeclado)
+                Inicializar()
             End If
 
         End If
