@@ -1,7 +1,7 @@
-' One test a job, through Form1 as My.Application opens it. The keys are virtual-key codes: 53 is
-' the coin key 5, 65 A, 80 P, 49 the key 1, 38 the up arrow, 27 Escape, 90 Z (not a game key).
-' A key-down answer of 1 is swallowed, 0 passed on, -1 met no hook.
-Public Class JobTests
+' One test for each thing Form1 does, through Form1 as My.Application opens it. The keys are
+' virtual-key codes: 53 is the coin key 5, 65 A, 80 P, 49 the key 1, 38 the up arrow, 27 Escape,
+' 90 Z (not a game key). A key-down answer of 1 is swallowed, 0 passed on, -1 met no hook.
+Public Class Form1Tests
 
     <Fact>
     Public Sub StartShowsNothingLeftWithTheHookSetAndTheVolumeMuted()
